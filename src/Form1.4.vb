@@ -229,6 +229,41 @@ Error_Exit:
         End If
     End Sub
 
+    ''' <summary>
+    ''' Writes each row as one line in Shift_JIS, the encoding Open reads; the column names come
+    ''' first only when writeHeader is True.
+    ''' </summary>
+    Private Sub ConvertDataTableToCsv(ByVal dt As DataTable, ByVal csvPath As String, ByVal writeHeader As Boolean)
+        Dim fields As New List(Of String)
+
+        Using writer As New StreamWriter(csvPath, False, Encoding.GetEncoding("shift_jis"))
+            If writeHeader Then
+                For Each col As DataColumn In dt.Columns
+                    fields.Add(EncloseDoubleQuotesIfNeed(col.ColumnName))
+                Next
+                writer.WriteLine(String.Join(",", fields))
+            End If
+            For Each row As DataRow In dt.Rows
+                fields.Clear()
+                For Each col As DataColumn In dt.Columns
+                    fields.Add(EncloseDoubleQuotesIfNeed(row.Item(col).ToString))
+                Next
+                writer.WriteLine(String.Join(",", fields))
+            Next
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A field with a comma, a double quote, a line break or spaces at either end is enclosed in
+    ''' double quotes, and its double quotes are doubled.
+    ''' </summary>
+    Private Function EncloseDoubleQuotesIfNeed(ByVal field As String) As String
+        If field.IndexOfAny({""""c, ","c, ControlChars.Cr, ControlChars.Lf}) >= 0 Or field <> field.Trim(" "c) Then
+            Return """" & field.Replace("""", """""") & """"
+        End If
+        Return field
+    End Function
+
     Private Sub EndToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles EndToolStripMenuItem.Click
         Form_End()
         Me.Close()
@@ -242,6 +277,33 @@ Error_Exit:
 
     Private Sub RadioButton2_Click(sender As Object, e As EventArgs) Handles RadioButton2_User.Click
         Flt_Change(RadioButton2_User, RadioButton1_Standard)
+    End Sub
+
+    ''' <summary>
+    ''' A table without a filter value ("0" or "1" in row 1, column 6) keeps Standard.
+    ''' </summary>
+    Private Sub Flt_Change(ByVal Chosen As RadioButton, ByVal Other As RadioButton)
+        Dim flt As String = DataTable1.Rows(TABLE_ROW_INFO).Item(TABLE_FNC_SET).ToString
+
+        If flt <> "0" And flt <> "1" Then
+            If Chosen Is RadioButton2_User Then
+                Error_Disp(Error_code.Flt)
+            End If
+            Exit Sub
+        End If
+        Chosen.Checked = True
+        Other.Checked = False
+        FltChange_Flag = True
+    End Sub
+
+    Private Sub Flt_Show()
+        If DataTable1.Rows(TABLE_ROW_INFO).Item(TABLE_FNC_SET).ToString = "1" Then
+            RadioButton2_User.Checked = True
+            RadioButton1_Standard.Checked = False
+        Else
+            RadioButton1_Standard.Checked = True
+            RadioButton2_User.Checked = False
+        End If
     End Sub
 #End Region
 
@@ -379,6 +441,23 @@ Error_Exit:
         If SerialPort1.IsOpen Then
             SerialPort1.Write([Command])
         End If
+    End Sub
+
+    Private Sub Send_OFF()
+        StartCommand("OFF")
+    End Sub
+
+    Private Sub Send_ON()
+        StartCommand("ON")
+    End Sub
+
+    ''' <summary>
+    ''' Runs on File > End and again on the close that follows; the reading loops stop on
+    ''' Form_Close_Flag.
+    ''' </summary>
+    Private Sub Form_End()
+        Form_Close_Flag = True
+        RsClose()
     End Sub
 
     Private Sub DataReceived(ByVal sender As Object, ByVal e As System.IO.Ports.SerialDataReceivedEventArgs) Handles SerialPort1.DataReceived

@@ -199,9 +199,9 @@ Partial Public Class Form1
 
         ' The end time is counted in seconds: the OLE date of today times 86400, plus Timer
         ' (seconds since midnight), plus D.
-        Time_buf = CDbl(86400 * Today.ToOADate + Timer + D)
+        Time_buf = CDbl(86400 * Today.ToOADate + DateAndTime.Timer + D)
 
-        While Time_buf > 86400 * Today.ToOADate + Timer
+        While Time_buf > 86400 * Today.ToOADate + DateAndTime.Timer
             ' Busy-waits with DoEvents so the form and the serial receive handling keep running
             ' during the delay.
             Application.DoEvents()
@@ -640,6 +640,85 @@ FNC_END:
 
     End Function
 
+    ''' <summary>
+    ''' Sends one setting and waits the balance's pause. DataReceived drops the ACK, so a line left
+    ''' after the pause means that the balance refused the setting.
+    ''' </summary>
+    Private Function Set_Command(ByVal [Command] As String) As Integer
+        StartCommand([Command])
+        Delay(Wait)
+
+        RecvDataAnalysis()
+        If WorkDat <> "" Then
+            Return Error_code.Rx
+        End If
+        Return Error_code.No_Error
+    End Function
+
+    Private Function ID_Write() As Integer
+        Dim errId As Integer
+
+        errId = Set_Command("ID," & TextBox_ID.Text)
+        If (errId <> 0) Then
+            Return errId
+        End If
+
+        Return ID_Check()
+    End Function
+
+    ''' <summary>
+    ''' A table whose version differs from the balance's is not written. Each refused setting is
+    ''' listed in DataTable3 by its command name, the filter as "Filter Setting".
+    ''' </summary>
+    Private Function Fnc_write() As Integer
+        Dim errId As Integer
+
+        errId = VR_Check(0)
+        If (errId <> 0) Then
+            Return errId
+        End If
+        If Vr_Buff <> DataTable1.Rows(TABLE_ROW_INFO).Item(1).ToString Then
+            Return Error_code.CsvVr
+        End If
+
+        DataTable3.Clear()
+        For i = 0 To Fnc_Num - 1
+            Fnc_Set(i, FncCombo(i).SelectedIndex)
+        Next i
+        If FltChange_Flag Then
+            errId = Set_Command("FL," & If(RadioButton2_User.Checked, USER_SETTING, STANDARD_SETTING).ToString("00"))
+            If (errId <> 0) Then
+                DataTable3.Rows.Add("Filter Setting")
+            End If
+        End If
+        If DataTable3.Rows.Count > 0 Then
+            Return Error_code.SetParameter
+        End If
+
+        Table_Set_Change()
+        FltChange_Flag = False
+        Return Error_code.No_Error
+    End Function
+
+    Private Function Fnc_init_write() As Integer
+        DataTable3.Clear()
+        For i = 0 To Fnc_Num - 1
+            Fnc_Set(i, DataTable1.Rows(TABLE_ROW_DATA + i).Item(TABLE_FNC_INIT))
+        Next i
+        If DataTable3.Rows.Count > 0 Then
+            Return Error_code.SetParameter
+        End If
+        Return Error_code.No_Error
+    End Function
+
+    Private Sub Fnc_Set(ByVal i As Integer, ByVal value As Integer)
+        Dim com As String = DataTable1.Rows(TABLE_ROW_DATA + i).Item(TABLE_FNC_COM).ToString
+
+        If Set_Command(com & "," & value.ToString("00")) <> 0 Then
+            DataTable3.Rows.Add(com)
+        End If
+    End Sub
+
     Private Sub RecvDataAnalysis()
 
         WorkDat = ""
@@ -858,6 +937,79 @@ FNC_INT_END2:
         ProgressChanged(Progress * 100 / 150)
     End Sub
 
+
+    Private Sub Tab_Clear()
+        TabControl1.TabPages.Clear()
+        Array.Clear(FncCombo, 0, FncCombo.Length)
+    End Sub
+
+    ''' <summary>
+    ''' Puts each function on the tab of its category, as CAT_Show made them: a label and a list of
+    ''' its values 0 to the upper limit, each shown by its caption where it has one. With
+    ''' START_READ_FNC the filter setting is read from the balance too; a timeout there means a
+    ''' balance without the filter.
+    ''' </summary>
+    Private Sub FNC_Show(ByVal start As Integer)
+        Dim row As DataRow
+        Dim caption As String
+        Dim k As Integer
+        Dim top(Cat_Num) As Integer
+
+        For i = 0 To Fnc_Num - 1
+            row = DataTable1.Rows(TABLE_ROW_DATA + i)
+            For k = 0 To Cat_Num - 1
+                If DataTable1.Rows(TABLE_ROW_DATA + k).Item(TABLE_CAT_CAT).ToString = row.Item(TABLE_FNC_CAT).ToString Then
+                    Exit For
+                End If
+            Next k
+            If k = Cat_Num Then
+                Continue For
+            End If
+
+            Dim lbl As New Label
+            lbl.Text = row.Item(TABLE_FNC_DISP) & "  " & row.Item(TABLE_FNC_CAP)
+            lbl.Location = New Point(10, top(k) + 13)
+            lbl.Size = New Size(310, 20)
+
+            FncCombo(i) = New ComboBox
+            FncCombo(i).DropDownStyle = ComboBoxStyle.DropDownList
+            FncCombo(i).Location = New Point(330, top(k) + 10)
+            FncCombo(i).Width = 220
+            For v = 0 To CInt(row.Item(TABLE_FNC_LIMIT))
+                caption = row.Item(TABLE_FNC_VALCAP + v).ToString
+                FncCombo(i).Items.Add(If(caption = "", v.ToString, caption))
+            Next v
+
+            TabControl1.TabPages(k).Controls.Add(lbl)
+            TabControl1.TabPages(k).Controls.Add(FncCombo(i))
+            top(k) += 28
+        Next i
+        Fnc_Undo()
+
+        If start = START_READ_FNC Then
+            FLT_Check()
+            Flt_Show()
+        End If
+        Progress += 1
+        ProgressChanged(Progress * 100 / 150)
+    End Sub
+
+    Private Sub Fnc_Undo()
+        For i = 0 To Fnc_Num - 1
+            FncCombo(i).SelectedIndex = CInt(DataTable1.Rows(TABLE_ROW_DATA + i).Item(TABLE_FNC_SET))
+        Next i
+    End Sub
+
+    Private Sub Table_Set_Change()
+        Dim flt As String = DataTable1.Rows(TABLE_ROW_INFO).Item(TABLE_FNC_SET).ToString
+
+        For i = 0 To Fnc_Num - 1
+            DataTable1.Rows(TABLE_ROW_DATA + i).Item(TABLE_FNC_SET) = FncCombo(i).SelectedIndex
+        Next i
+        If flt = "0" Or flt = "1" Then
+            DataTable1.Rows(TABLE_ROW_INFO).Item(TABLE_FNC_SET) = If(RadioButton2_User.Checked, USER_SETTING, STANDARD_SETTING)
+        End If
+    End Sub
 
     Private Sub CAT_Remove()
 

@@ -157,6 +157,7 @@ Partial Public Class Form1
     ''' The stopwatch is created stopped and measures nothing until Start is called.
     ''' </summary>
     Private sw As New Stopwatch()
+    Private cycl_cnt As Integer
 #End Region
 
 #Region " 定数 "
@@ -176,6 +177,19 @@ Partial Public Class Form1
     Private Const ERROR_CSV_DATA As Integer = 8
     Private Const ERROR_CSV_VR As Integer = 9
     Private Const ERROR_NONFLT As Integer = 10
+    Private Enum Error_code
+        No_Error = OK
+        Com = ERROR_COMOPEN
+        Connect = ERROR_COMMUNICATE
+        Rx = ERROR_RXDATA
+        Timeout = ERROR_SRIALTIMEOUT
+        Flt = ERROR_FLT
+        SetParameter = ERROR_SET_PARAM
+        PasswordLock = ERROR_PASSWORD_LOCK
+        CsvData = ERROR_CSV_DATA
+        CsvVr = ERROR_CSV_VR
+        Nonflt = ERROR_NONFLT
+    End Enum
     'ステータスバーの目盛MAX
     Private Const PROGRESS_MAX_START As Integer = 150
     Private Const PROGRESS_MAX_AUTO As Integer = 100
