@@ -86,8 +86,16 @@ Module Balance
                 If ch <> vbCr And ch <> vbLf Then
                     line &= ch
                 ElseIf line <> "" Then
+                    ' The program's side shows 7 bits as ISTRIP and a parity as INPCK where the
+                    ' pseudo-terminal keeps no CS7 or PARENB (stubs/SerialPortEvents.vb); it
+                    ' marks a port just opened within some milliseconds.
+                    Threading.Thread.Sleep(50)
                     tcgetattr(slave, termios)
-                    If (BitConverter.ToUInt32(termios, 8) And &O11477UI) = wanted Then
+                    Dim iflag As UInteger = BitConverter.ToUInt32(termios, 0)
+                    Dim cflag As UInteger = BitConverter.ToUInt32(termios, 8)
+                    If (iflag And &O40UI) <> 0 Then cflag = cflag And Not &O60UI Or &O40UI
+                    If (iflag And &O20UI) <> 0 Then cflag = cflag Or &O400UI
+                    If (cflag And &O11477UI) = wanted Then
                         For Each answer In Reply(line)
                             Dim bytes = Text.Encoding.ASCII.GetBytes(answer & vbCrLf)
                             WriteFd(master, bytes, New IntPtr(bytes.Length))
