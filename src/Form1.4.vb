@@ -280,7 +280,8 @@ Error_Exit:
     End Sub
 
     ''' <summary>
-    ''' A table without a filter value ("0" or "1" in row 1, column 6) keeps Standard.
+    ''' A table without a filter value ("0" or "1" in row 1, column 6) keeps the buttons as Flt_Show
+    ''' shows it, whatever the click did to them.
     ''' </summary>
     Private Sub Flt_Change(ByVal Chosen As RadioButton, ByVal Other As RadioButton)
         Dim flt As String = DataTable1.Rows(TABLE_ROW_INFO).Item(TABLE_FNC_SET).ToString
@@ -289,6 +290,7 @@ Error_Exit:
             If Chosen Is RadioButton2_User Then
                 Error_Disp(Error_code.Flt)
             End If
+            Flt_Show()
             Exit Sub
         End If
         Chosen.Checked = True

@@ -42,7 +42,7 @@ Public Module SerialPortEvents
                         End If
                     Catch
                     End Try
-                    Threading.Thread.Sleep(10)
+                    Threading.Thread.Sleep(5)
                 End While
             End Sub)
         watcher.IsBackground = True

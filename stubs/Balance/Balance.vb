@@ -82,14 +82,14 @@ Module Balance
                 Threading.Thread.Sleep(10)
                 Continue While
             End If
+            ' The program's side shows 7 bits as ISTRIP and a parity as INPCK where the
+            ' pseudo-terminal keeps no CS7 or PARENB (stubs/SerialPortEvents.vb); it marks a port
+            ' just opened within a few milliseconds.
+            Threading.Thread.Sleep(20)
             For Each ch As Char In Text.Encoding.ASCII.GetString(buf, 0, n)
                 If ch <> vbCr And ch <> vbLf Then
                     line &= ch
                 ElseIf line <> "" Then
-                    ' The program's side shows 7 bits as ISTRIP and a parity as INPCK where the
-                    ' pseudo-terminal keeps no CS7 or PARENB (stubs/SerialPortEvents.vb); it
-                    ' marks a port just opened within some milliseconds.
-                    Threading.Thread.Sleep(50)
                     tcgetattr(slave, termios)
                     Dim iflag As UInteger = BitConverter.ToUInt32(termios, 0)
                     Dim cflag As UInteger = BitConverter.ToUInt32(termios, 8)

@@ -1,0 +1,89 @@
+Public Class WriteTests
+    <Test>
+    Public Sub ChangeWritesTheIdAndUndoPutsTheReadOneBack()
+        Using s As New Session()
+            s.Form.Button_Start1.PerformClick()
+            s.Form.TextBox_ID.Text = "NEW-01"
+            s.Answers.Enqueue(DialogResult.Cancel)
+            s.Form.Button_Change2.PerformClick()
+            Assert.AreEqual(1, s.Messages.Count)
+            s.Form.Button_Start1.PerformClick()
+            Assert.AreEqual("LAB-007", s.Form.TextBox_ID.Text)
+
+            s.Form.TextBox_ID.Text = "NEW-01"
+            s.Form.Button_Change2.PerformClick()
+            Assert.AreEqual("Successfully completed.", s.Messages.Last())
+            Assert.AreEqual("NEW-01", s.Form.TextBox_ID.Text)
+            s.Form.TextBox_ID.Text = "X"
+            s.Form.Button_Undo2.PerformClick()
+            Assert.AreEqual("NEW-01", s.Form.TextBox_ID.Text)
+            s.Form.Button_Start1.PerformClick()
+            Assert.AreEqual("NEW-01", s.Form.TextBox_ID.Text)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub RefusedIdGivesAnErrorMessage()
+        Using s As New Session()
+            s.Form.Button_Start1.PerformClick()
+            s.Form.TextBox_ID.Text = ""
+            s.Form.Button_Change2.Enabled = True
+            s.Form.Button_Change2.PerformClick()
+            Assert.AreEqual("Recieve Data Error!  ", s.Messages.Last())
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub ChangeWritesTheTableAndTheFilter()
+        Using s As New Session()
+            s.Form.Button_Start.PerformClick()
+            s.Choice("Cond").SelectedIndex = 0
+            s.Choice("Cint").SelectedIndex = 24
+            s.Form.RadioButton2_User.PerformClick()
+            Assert.IsTrue(s.Form.RadioButton2_User.Checked)
+            s.Form.Button_Change.PerformClick()
+            Assert.AreEqual({"Click 'OK' to change function.", "Successfully completed."}, s.Messages)
+
+            s.Form.Button_Start.PerformClick()
+            Assert.AreEqual("Fast", s.Choice("Cond").Text)
+            Assert.AreEqual("24", s.Choice("Cint").Text)
+            Assert.IsTrue(s.Form.RadioButton2_User.Checked)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub UndoPutsTheTableValuesBack()
+        Using s As New Session()
+            s.Form.Button_Start.PerformClick()
+            s.Choice("Cond").SelectedIndex = 0
+            s.Choice("dF").SelectedIndex = 10
+            s.Form.Button_Undo.PerformClick()
+            Assert.AreEqual("Slow", s.Choice("Cond").Text)
+            Assert.AreEqual("0.5 s", s.Choice("dF").Text)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub InitializeWritesTheInitialValuesAndReadsAgain()
+        Using s As New Session()
+            s.Form.Button_Start.PerformClick()
+            s.Form.Button_Init.PerformClick()
+            Assert.AreEqual({"Click 'OK' to initialize function.", "Successfully completed."}, s.Messages)
+            Assert.AreEqual("Middle", s.Choice("Cond").Text)
+            Assert.AreEqual("0.2 s", s.Choice("dF").Text)
+            Assert.AreEqual("Off", s.Choice("Cint").Text)
+            Assert.AreEqual("Key", s.Choice("outM").Text)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub UserIsRefusedOnABalanceWithoutTheFilter()
+        Using s As New Session("--no-filter")
+            s.Form.Button_Start.PerformClick()
+            s.Form.RadioButton2_User.PerformClick()
+            Assert.AreEqual({"For this balance, 'User Setting' cannot be selected."}, s.Messages)
+            Assert.IsTrue(s.Form.RadioButton1_Standard.Checked)
+            Assert.IsFalse(s.Form.RadioButton2_User.Checked)
+        End Using
+    End Sub
+End Class
