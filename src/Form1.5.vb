@@ -878,6 +878,8 @@ FNC_INT_END2:
                 For k = i + 1 To Fnc_Num - 1
                     DataTable1.Rows(3 + k - 1).Item(3) = DataTable1.Rows(3 + k).Item(3)
                 Next k
+                ' The last entry, now moved up, is emptied so that it is not read twice.
+                DataTable1.Rows(3 + Fnc_Num - 1).Item(3) = ""
                 ' Revisit the same index, because the next function's unsplit text has just been
                 ' moved up into this row.
                 i = i - 1

@@ -37,6 +37,8 @@ Public Class Session
             Global.WindowsApplication1.My.MySettings.Default.Reload()
         End If
         Form = New Form1()
+        Form.OpenFileDialog1.InitialDirectory = Folder
+        Form.SaveFileDialog1.InitialDirectory = Folder
         SerialPortEvents.Watch(Form.SerialPort1)
         Form.Show()
         Application.DoEvents()
@@ -51,11 +53,12 @@ Public Class Session
                 Messages.Add(shown.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(shown))
                 shown.DialogResult = If(Answers.Count > 0, Answers.Dequeue(), DialogResult.OK)
                 Exit For
-            ElseIf shown.GetType().Name.Contains("FileDialog") Then
+            ElseIf shown.GetType().Name = "DialogForm" Then
                 answered.Add(shown)
                 Dim controls = All(shown)
-                controls.Find(Function(c) TypeOf c Is ComboBox AndAlso c.Text = "").Text = FilePath
-                CType(controls.Find(Function(c) TypeOf c Is Button AndAlso (c.Text = "Open" Or c.Text = "Save")), Button).PerformClick()
+                controls.Find(Function(c) c.GetType() Is GetType(ComboBox) AndAlso CType(c, ComboBox).DropDownStyle = ComboBoxStyle.DropDown).Text = FilePath
+                Dim ok As Button = controls.Find(Function(c) TypeOf c Is Button AndAlso (c.Text = "Open" Or c.Text = "Save"))
+                shown.BeginInvoke(New Action(AddressOf ok.PerformClick))
                 Exit For
             End If
         Next
