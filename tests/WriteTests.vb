@@ -76,6 +76,38 @@ Public Class WriteTests
         End Using
     End Sub
 
+    ''' <summary>Reads the table, saves it, changes its text and opens it again.</summary>
+    Private Shared Sub OpenEdited(s As Session, text As String, edited As String)
+        s.Form.Button_Start.PerformClick()
+        s.FilePath = IO.Path.Combine(s.Folder, "edited.csv")
+        s.Form.SaveToolStripMenuItem.PerformClick()
+        Dim csv = IO.File.ReadAllText(s.FilePath)
+        StringAssert.Contains(text, csv)
+        IO.File.WriteAllText(s.FilePath, csv.Replace(text, edited))
+        s.Form.OpenToolStripMenuItem.PerformClick()
+    End Sub
+
+    <Test>
+    Public Sub RefusedSettingsAreListedByName()
+        Using s As New Session()
+            OpenEdited(s, ",1,1,2,2,1,#COND,", ",1,1,5,4,1,#COND,")
+            s.Form.Button_Change.PerformClick()
+            Assert.AreEqual("The following parameters could not be set." & vbCr & "1) Cond" & vbCr, s.Messages.Last())
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub TableOfAnotherVersionIsNotWritten()
+        Using s As New Session()
+            OpenEdited(s, "Ver 1.04", "Ver 2.00")
+            s.Choice("Cond").SelectedIndex = 0
+            s.Form.Button_Change.PerformClick()
+            Assert.AreEqual("It cannot be changed because the software version of the balance is different.", s.Messages.Last())
+            s.Form.Button_Start.PerformClick()
+            Assert.AreEqual("Slow", s.Choice("Cond").Text)
+        End Using
+    End Sub
+
     <Test>
     Public Sub UserIsRefusedOnABalanceWithoutTheFilter()
         Using s As New Session("--no-filter")
