@@ -964,9 +964,6 @@ FNC_INT_END2:
                     Exit For
                 End If
             Next k
-            If k = Cat_Num Then
-                Continue For
-            End If
 
             Dim lbl As New Label
             lbl.Text = row.Item(TABLE_FNC_DISP) & "  " & row.Item(TABLE_FNC_CAP)

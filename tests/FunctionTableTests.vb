@@ -27,17 +27,27 @@ Public Class FunctionTableTests
 
     <Test>
     Public Sub LockedBalanceGivesThePasswordLockMessageAndNoTabs()
+        Dim table = IO.Path.GetTempFileName()
+        Using s As New Session()
+            s.Form.Button_Start.PerformClick()
+            s.FilePath = table
+            s.Form.SaveToolStripMenuItem.PerformClick()
+        End Using
+        Dim lockMessage = "Please disable the password lock function of the balance."
         Using s As New Session("--locked")
             s.Form.Button_Start.PerformClick()
-            Assert.AreEqual({"Please disable the password lock function of the balance."}, s.Messages)
+            Assert.AreEqual({lockMessage}, s.Messages)
             Assert.AreEqual(0, s.Form.TabControl1.TabCount)
 
-            ' Both Change buttons meet the lock too.
+            ' Both Change buttons meet the lock too, the function box's with a table from a file.
             s.Form.Button_Start1.PerformClick()
             s.Form.Button_Change2.PerformClick()
-            Assert.AreEqual("Please disable the password lock function of the balance.", s.Messages.Last())
-            Assert.AreEqual(3, s.Messages.Count)
+            s.FilePath = table
+            s.Form.OpenToolStripMenuItem.PerformClick()
+            s.Form.Button_Change.PerformClick()
+            Assert.AreEqual({lockMessage, "Click 'OK' to change function.", lockMessage, "Click 'OK' to change function.", lockMessage}, s.Messages)
         End Using
+        IO.File.Delete(table)
     End Sub
 
     <Test>
