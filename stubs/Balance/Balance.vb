@@ -82,15 +82,19 @@ Module Balance
                 Threading.Thread.Sleep(10)
                 Continue While
             End If
-            ' The program's side shows 7 bits as ISTRIP and a parity as INPCK where the
-            ' pseudo-terminal keeps no CS7 or PARENB (stubs/SerialPortEvents.vb); it marks a port
-            ' just opened within a few milliseconds.
-            Threading.Thread.Sleep(20)
             For Each ch As Char In Text.Encoding.ASCII.GetString(buf, 0, n)
                 If ch <> vbCr And ch <> vbLf Then
                     line &= ch
                 ElseIf line <> "" Then
-                    tcgetattr(slave, termios)
+                    ' The program's side shows 7 bits as ISTRIP and a parity as INPCK where the
+                    ' pseudo-terminal keeps no CS7 or PARENB, and IUTF8 once it has done so since
+                    ' the port was opened (stubs/SerialPortEvents.vb).
+                    Dim marked As Date = Now.AddSeconds(2)
+                    Do
+                        tcgetattr(slave, termios)
+                        If (BitConverter.ToUInt32(termios, 0) And &O40000UI) <> 0 Or Now > marked Then Exit Do
+                        Threading.Thread.Sleep(2)
+                    Loop
                     Dim iflag As UInteger = BitConverter.ToUInt32(termios, 0)
                     Dim cflag As UInteger = BitConverter.ToUInt32(termios, 8)
                     If (iflag And &O40UI) <> 0 Then cflag = cflag And Not &O60UI Or &O40UI
