@@ -29,6 +29,9 @@ Public Class BalanceBoxTests
     <Test>
     Public Sub AutoSettingFindsTheBalanceAndKeepsItsSettings()
         Using s As New Session("--baud", "9600", "--length", "8", "--parity", "none")
+            IO.File.WriteAllText(IO.Path.Combine(s.Folder, "COM1"), "")
+            s.Restart()
+            s.Form.ComboBox_Com.SelectedIndex = 1
             s.Form.Button_AutoSetting.PerformClick()
             Assert.AreEqual({"Successfully completed."}, s.Messages)
             Assert.IsTrue(s.Form.BPS_9600.Checked And s.Form.LENGTH_8.Checked And s.Form.PARITY_NONE.Checked)
@@ -36,6 +39,7 @@ Public Class BalanceBoxTests
 
             s.Restart()
             Assert.IsTrue(s.Form.BPS_9600.Checked And s.Form.LENGTH_8.Checked And s.Form.PARITY_NONE.Checked)
+            StringAssert.StartsWith("COM5 ", s.Form.ComboBox_Com.Text)
             s.Form.Button_Start1.PerformClick()
             Assert.AreEqual("SIM-220", s.Form.Label_TN.Text)
         End Using

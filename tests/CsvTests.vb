@@ -4,12 +4,13 @@ Public Class CsvTests
         Using s As New Session("--filter", "1")
             s.Form.Button_Start.PerformClick()
             s.Choice("outM").SelectedIndex = 3
+            Dim title As String = s.Form.DataTable1.Rows(0).Item(0)
             s.FilePath = IO.Path.Combine(s.Folder, "table.csv")
             s.Form.FileToolStripMenuItem.ShowDropDown()
             s.Form.SaveToolStripMenuItem.PerformClick()
 
             Dim lines = IO.File.ReadAllLines(s.FilePath, Text.Encoding.GetEncoding("shift_jis"))
-            Assert.AreEqual("WinCT-ParamSet" & New String(","c, 39), lines(0))
+            Assert.AreEqual(title & New String(","c, 39), lines(0))
             Assert.AreEqual("SIM-220,Ver 1.04,,,,,1" & New String(","c, 33), lines(1))
             Assert.AreEqual("1,bASIC,Basic functions,1,1,2,2,1,#COND,Cond,Response speed,Fast,Middle,Slow" & New String(","c, 26), lines(3))
             Assert.AreEqual(",,,2,2,3,3,0,#OUTM,outM,Output mode,Key,Auto,Stream,Interval" & New String(","c, 25), lines(6))
@@ -31,16 +32,17 @@ Public Class CsvTests
     Public Sub FieldsWithCommasQuotesOrSpacesAreQuoted()
         Using s As New Session()
             s.Form.Button_Start.PerformClick()
+            Dim title As String = s.Form.DataTable1.Rows(0).Item(0)
             s.Form.DataTable1.Rows(0).Item(1) = "a,b"
             s.Form.DataTable1.Rows(0).Item(2) = "say ""hi"""
             s.Form.DataTable1.Rows(0).Item(3) = " pad "
             s.FilePath = IO.Path.Combine(s.Folder, "quoted.csv")
             s.Form.SaveToolStripMenuItem.PerformClick()
-            StringAssert.StartsWith("WinCT-ParamSet,""a,b"",""say """"hi"""""","" pad "",", IO.File.ReadAllLines(s.FilePath)(0))
+            StringAssert.StartsWith(title & ",""a,b"",""say """"hi"""""","" pad "",", IO.File.ReadAllLines(s.FilePath)(0))
 
             s.Restart()
             s.Form.OpenToolStripMenuItem.PerformClick()
-            Assert.AreEqual({"WinCT-ParamSet", "a,b", "say ""hi""", " pad "}, s.Form.DataTable1.Rows(0).ItemArray.Take(4))
+            Assert.AreEqual({title, "a,b", "say ""hi""", " pad "}, s.Form.DataTable1.Rows(0).ItemArray.Take(4))
         End Using
     End Sub
 

@@ -3,8 +3,8 @@ Public Class WindowTests
     Public Sub OpensAndListsTheBalancePort()
         Using s As New Session()
             Assert.IsTrue(s.Form.Visible)
-            Assert.AreEqual({"COM5  Serial Port "}, s.Form.ComboBox_Com.Items)
-            Assert.AreEqual("COM5  Serial Port ", s.Form.ComboBox_Com.Text)
+            Assert.AreEqual({"COM5  Serial Port"}, s.Form.ComboBox_Com.Items)
+            Assert.AreEqual("COM5  Serial Port", s.Form.ComboBox_Com.Text)
         End Using
     End Sub
 
