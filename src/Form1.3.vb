@@ -171,7 +171,7 @@ Partial Public Class Form1
                 '-----PUSE PART-----
                 errId = Puse_check()
                 ' A Puse_check or Lock_check error is only shown; the routine still goes through
-                ' the normal end below. StartBtn_Flag is then set as well.
+                ' the normal end below, but StartBtn_Flag stays cleared.
                 If (errId <> 0) Then
                     Error_Disp(errId)
                 Else
@@ -231,6 +231,9 @@ Partial Public Class Form1
                         FNC_Show(1)           ' タブ表示
 
                         CAT_Remove()          ' 既存テーブルクリア
+
+                        '粗調整完了。粗調整完了フラグを立てる
+                        StartBtn_Flag = True
                     End If
                 End If
 
@@ -242,9 +245,6 @@ Partial Public Class Form1
         Send_ON()            ' sigComOn
         RsClose()
         StartRoutine_End()
-
-        '粗調整完了。粗調整完了フラグを立てる
-        StartBtn_Flag = True
 
     End Sub
 
@@ -310,8 +310,10 @@ Partial Public Class Form1
 
         Ret = RsOpen()
         If (Ret <> 0) Then
-            ' The open result only selects the message; the steps below run either way.
+            ' A port that does not open ends the write here, with the controls given back.
             ErrorMessage_Com()
+            StartRoutine_End()
+            Exit Sub
         End If
         SaveMySettings()
         Send_OFF()
@@ -381,6 +383,8 @@ Partial Public Class Form1
         Ret = RsOpen()
         If (Ret <> 0) Then
             ErrorMessage_Com()
+            StartRoutine_End()
+            Exit Sub
         End If
         SaveMySettings()
         Send_OFF()

@@ -8,6 +8,7 @@ Partial Public Class Form1
 
     Private Sub Button_Init_Click(sender As Object, e As EventArgs) Handles Button_Init.Click
         Dim result As Integer
+        Dim write_result As Integer
         Dim sys_name As String = System.Globalization.CultureInfo.CurrentCulture.Name.ToString
         Dim res As DialogResult
 
@@ -37,6 +38,8 @@ Partial Public Class Form1
         result = RsOpen()
         If result Then
             ErrorMessage_Com()
+            StartRoutine_End()
+            Exit Sub
         End If
         '-------------------------------------------
         SaveMySettings()
@@ -51,7 +54,7 @@ Partial Public Class Form1
             Error_Disp(result)
         Else
             Puse_check()
-            result = Fnc_init_write()
+            write_result = Fnc_init_write()
             ProgressChanged(100)
             '-------------------------------------------
             StartRoutine_Start(0)
@@ -104,12 +107,13 @@ Partial Public Class Form1
                 CAT_Show()
                 FNC_Show(1)
                 CAT_Remove()
-            End If
 
-            If result Then
-                Error_Disp(result)
-            Else
-                CompletedMessage()
+                ' The write's own result is reported once the table has been read again.
+                If write_result Then
+                    Error_Disp(write_result)
+                Else
+                    CompletedMessage()
+                End If
             End If
         End If
 
@@ -178,7 +182,8 @@ Partial Public Class Form1
                     End If
                     DataTable1.Rows.Add(MyLine)
                     Progress = Progress + 1
-                    ' This scale assumes about 150 lines. For example, 75 lines gives 50.
+                    ' This scale assumes about 150 lines. For example, 75 lines gives 50; past
+                    ' that the bar stays full.
                     ProgressChanged(Progress * 100 / 150)
                 End While
 CSV_End:
@@ -1003,7 +1008,7 @@ Error_Exit:
     ''' DoEvents lets pending window messages, including user input, run before this returns.
     ''' </summary>
     Private Sub ProgressChanged(flaction As Integer)
-        ProgressBar1.Value = flaction
+        ProgressBar1.Value = Math.Min(flaction, ProgressBar1.Maximum)
         Me.Refresh()
         Application.DoEvents()
     End Sub

@@ -85,8 +85,8 @@ Partial Public Class Form1
                     Filter_Buf = DataTable3.Rows(I).Item(0)
                 End If
                 For J As Integer = 0 To Fnc_Num - 1
-                    If DataTable3.Rows(I).Item(0) = DataTable1.Rows(3 + J).Item(8) Then
-                        Filter_Buf = DataTable1.Rows(3 + J).Item(9)
+                    If DataTable3.Rows(I).Item(0) = DataTable1.Rows(3 + J).Item(8).ToString Then
+                        Filter_Buf = DataTable1.Rows(3 + J).Item(9).ToString
                     End If
                 Next J
                 ' Builds a numbered list, for example "1) X" & vbCr & "2) Y".

@@ -25,6 +25,13 @@ Public Class CsvTests
             Assert.AreEqual("0.5 s", s.Choice("dF").Text)
             Assert.IsTrue(s.Form.RadioButton2_User.Checked)
             Assert.IsTrue(s.Form.Label7.Text.EndsWith("table.csv"))
+
+            ' 150 more empty rows go past the progress bar's scale.
+            IO.File.AppendAllText(s.FilePath, String.Concat(Enumerable.Repeat(New String(","c, 39) & vbCrLf, 150)))
+            s.Restart()
+            s.Form.OpenToolStripMenuItem.PerformClick()
+            Assert.IsEmpty(s.Messages)
+            Assert.AreEqual("Interval", s.Choice("outM").Text)
         End Using
     End Sub
 

@@ -1,4 +1,6 @@
 Public Class WriteTests
+    Private Const CanNotOpen As String = "Can not Open!" & vbCr & "Please Check Setting of Com Port."
+
     <Test>
     Public Sub ChangeWritesTheIdAndUndoPutsTheReadOneBack()
         Using s As New Session()
@@ -19,6 +21,13 @@ Public Class WriteTests
             Assert.AreEqual("NEW-01", s.Form.TextBox_ID.Text)
             s.Form.Button_Start1.PerformClick()
             Assert.AreEqual("NEW-01", s.Form.TextBox_ID.Text)
+
+            ' A port that does not open stops the write at its message.
+            IO.File.Delete(IO.Path.Combine(s.Folder, "COM5"))
+            s.Messages.Clear()
+            s.Form.Button_Change2.PerformClick()
+            Assert.AreEqual({"Click 'OK' to change function.", CanNotOpen}, s.Messages)
+            Assert.IsTrue(s.Form.Button_Change2.Enabled)
         End Using
     End Sub
 
@@ -48,6 +57,12 @@ Public Class WriteTests
             Assert.AreEqual("Fast", s.Choice("Cond").Text)
             Assert.AreEqual("24", s.Choice("Cint").Text)
             Assert.IsTrue(s.Form.RadioButton2_User.Checked)
+
+            IO.File.Delete(IO.Path.Combine(s.Folder, "COM5"))
+            s.Messages.Clear()
+            s.Form.Button_Change.PerformClick()
+            Assert.AreEqual({"Click 'OK' to change function.", CanNotOpen}, s.Messages)
+            Assert.IsTrue(s.Form.Button_Change.Enabled)
         End Using
     End Sub
 
@@ -73,6 +88,13 @@ Public Class WriteTests
             Assert.AreEqual("0.2 s", s.Choice("dF").Text)
             Assert.AreEqual("Off", s.Choice("Cint").Text)
             Assert.AreEqual("Key", s.Choice("outM").Text)
+
+            ' A refused initial value is reported, after the table is read again.
+            s.Messages.Clear()
+            OpenEdited(s, ",1,1,2,1,1,#COND,", ",1,1,2,1,5,#COND,")
+            s.Form.Button_Init.PerformClick()
+            Assert.AreEqual({"Click 'OK' to initialize function.", "The following parameters could not be set." & vbCr & "1) Cond" & vbCr}, s.Messages)
+            Assert.AreEqual("Middle", s.Choice("Cond").Text)
         End Using
     End Sub
 
