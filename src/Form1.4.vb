@@ -181,6 +181,13 @@ Partial Public Class Form1
                         GoTo CSV_End
                     End If
                     DataTable1.Rows.Add(MyLine)
+                    ' A function's setting value has to be one of its choices, 0 to the upper limit.
+                    If DataTable1.Rows.Count > TABLE_ROW_DATA AndAlso MyLine(TABLE_FNC_CAT) <> "" Then
+                        If Not (IsNumeric(MyLine(TABLE_FNC_SET)) AndAlso CInt(MyLine(TABLE_FNC_SET)) >= 0 AndAlso CInt(MyLine(TABLE_FNC_SET)) <= CInt(MyLine(TABLE_FNC_LIMIT))) Then
+                            error_flag = True
+                            GoTo CSV_End
+                        End If
+                    End If
                     Progress = Progress + 1
                     ' This scale assumes about 150 lines. For example, 75 lines gives 50; past
                     ' that the bar stays full.

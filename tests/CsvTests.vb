@@ -62,6 +62,17 @@ Public Class CsvTests
             Assert.AreEqual({"File can not open."}, s.Messages)
             Assert.AreEqual(0, s.Form.TabControl1.TabCount)
             Assert.AreEqual(4, s.Form.DataTable1.Rows.Count)
+
+            ' Nor can a table whose setting value is past its upper limit.
+            s.Form.Button_Start.PerformClick()
+            s.FilePath = IO.Path.Combine(s.Folder, "table.csv")
+            s.Form.SaveToolStripMenuItem.PerformClick()
+            IO.File.WriteAllText(s.FilePath, IO.File.ReadAllText(s.FilePath).Replace(",1,1,2,2,1,#COND,", ",1,1,2,3,1,#COND,"))
+            s.Restart()
+            s.Messages.Clear()
+            s.Form.OpenToolStripMenuItem.PerformClick()
+            Assert.AreEqual({"File can not open."}, s.Messages)
+            Assert.AreEqual(0, s.Form.TabControl1.TabCount)
         End Using
     End Sub
 End Class
