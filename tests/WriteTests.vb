@@ -1,5 +1,12 @@
 Public Class WriteTests
-    Private Const CanNotOpen As String = "Can not Open!" & vbCr & "Please Check Setting of Com Port."
+    ''' <summary>Removes the balance's port, then expects a write to stop at the port's message.</summary>
+    Private Shared Sub WriteStopsWhereThePortDoesNotOpen(s As Session, change As Button)
+        IO.File.Delete(IO.Path.Combine(s.Folder, "COM5"))
+        s.Messages.Clear()
+        change.PerformClick()
+        Assert.AreEqual({"Click 'OK' to change function.", "Can not Open!" & vbCr & "Please Check Setting of Com Port."}, s.Messages)
+        Assert.IsTrue(change.Enabled)
+    End Sub
 
     <Test>
     Public Sub ChangeWritesTheIdAndUndoPutsTheReadOneBack()
@@ -22,12 +29,7 @@ Public Class WriteTests
             s.Form.Button_Start1.PerformClick()
             Assert.AreEqual("NEW-01", s.Form.TextBox_ID.Text)
 
-            ' A port that does not open stops the write at its message.
-            IO.File.Delete(IO.Path.Combine(s.Folder, "COM5"))
-            s.Messages.Clear()
-            s.Form.Button_Change2.PerformClick()
-            Assert.AreEqual({"Click 'OK' to change function.", CanNotOpen}, s.Messages)
-            Assert.IsTrue(s.Form.Button_Change2.Enabled)
+            WriteStopsWhereThePortDoesNotOpen(s, s.Form.Button_Change2)
         End Using
     End Sub
 
@@ -58,11 +60,7 @@ Public Class WriteTests
             Assert.AreEqual("24", s.Choice("Cint").Text)
             Assert.IsTrue(s.Form.RadioButton2_User.Checked)
 
-            IO.File.Delete(IO.Path.Combine(s.Folder, "COM5"))
-            s.Messages.Clear()
-            s.Form.Button_Change.PerformClick()
-            Assert.AreEqual({"Click 'OK' to change function.", CanNotOpen}, s.Messages)
-            Assert.IsTrue(s.Form.Button_Change.Enabled)
+            WriteStopsWhereThePortDoesNotOpen(s, s.Form.Button_Change)
         End Using
     End Sub
 
