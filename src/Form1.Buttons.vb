@@ -58,7 +58,7 @@ Partial Public Class Form1
     ''' Reads type, serial number and ID. A failed check closes the port and leaves through
     ''' StartRoutine_Error, so it skips Send_ON and StartRoutine_End.
     ''' </summary>
-    Private Sub Button1_Click_1(sender As Object, e As EventArgs) Handles Button_Start1.Click
+    Private Sub Button_Start1_Click(sender As Object, e As EventArgs) Handles Button_Start1.Click
         Dim errId As Integer
 
         StartRoutine_Start(1)
@@ -133,7 +133,7 @@ Partial Public Class Form1
 
 
     '------粗調整------
-    Private Sub Button_Start_Click_1(sender As Object, e As EventArgs) Handles Button_Start.Click
+    Private Sub Button_Start_Click(sender As Object, e As EventArgs) Handles Button_Start.Click
         Dim Ret As Integer = 0
         Dim errId As Integer
 
@@ -275,7 +275,7 @@ Partial Public Class Form1
     ''' Writes the ID. Only the exact culture name "ja-JP" gets the Japanese prompt; every other
     ''' culture gets English. Cancel exits before any panel, progress or port change.
     ''' </summary>
-    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button_Change2.Click
+    Private Sub Button_Change2_Click(sender As Object, e As EventArgs) Handles Button_Change2.Click
         Dim Ret As Integer
         Dim loc As String = System.Globalization.CultureInfo.CurrentCulture.Name.ToString
         Dim dlgRet As DialogResult
@@ -349,7 +349,7 @@ Partial Public Class Form1
     ''' <summary>
     ''' Writes the function table with the same prompt and port sequence as the ID write.
     ''' </summary>
-    Private Sub Button_Change_Click_1(sender As Object, e As EventArgs) Handles Button_Change.Click
+    Private Sub Button_Change_Click(sender As Object, e As EventArgs) Handles Button_Change.Click
         Dim Ret As Integer
         Dim loc As String = System.Globalization.CultureInfo.CurrentCulture.Name.ToString
         Dim dlgRet As DialogResult
@@ -417,7 +417,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button_Undo2.Click
+    Private Sub Button_Undo2_Click(sender As Object, e As EventArgs) Handles Button_Undo2.Click
         Dim loc As String = System.Globalization.CultureInfo.CurrentCulture.Name.ToString
         Dim dlgRet As DialogResult
 
@@ -446,7 +446,7 @@ Partial Public Class Form1
     End Sub
 
 
-    Private Sub Button_Undo_Click_1(sender As Object, e As EventArgs) Handles Button_Undo.Click
+    Private Sub Button_Undo_Click(sender As Object, e As EventArgs) Handles Button_Undo.Click
         Dim loc As String = System.Globalization.CultureInfo.CurrentCulture.Name.ToString
         Dim dlgRet As DialogResult
 

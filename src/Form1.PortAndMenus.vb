@@ -562,15 +562,15 @@ Error_Exit:
         Dim BpsArray() As Integer = {2400, 9600, 19200, 38400, 600, 1200, 4800}
         ' The two arrays are read in pairs: (7, even), (7, odd), (8, none). The parity codes 2/1/0
         ' follow System.IO.Ports.Parity, where Even=2, Odd=1 and None=0.
-        Dim LengthParityArraya() As Integer = {7, 7, 8}
-        Dim LengthParityArrayb() As Integer = {2, 1, 0}
+        Dim LengthArray() As Integer = {7, 7, 8}
+        Dim ParityArray() As Integer = {2, 1, 0}
 
         For A As Integer = 0 To BpsArray.Length - 1
             Bps_buff = BpsArray(A)
 
             For B As Integer = 0 To 2
-                Length_buff = LengthParityArraya(B)
-                Parity_buff = LengthParityArrayb(B)
+                Length_buff = LengthArray(B)
+                Parity_buff = ParityArray(B)
                 ' Progress rises once per framing and once per attempt, up to 21 + 42 = 63 steps.
                 ' The * 100 / 100 leaves the value unchanged.
                 Progress = Progress + 1
@@ -709,7 +709,7 @@ Error_Exit:
         '-------------------------------------------
     End Sub
 
-    Private Sub _ComboBox_COM_DropDownClosed(sender As Object, e As EventArgs) Handles ComboBox_Com.DropDownClosed
+    Private Sub ComboBox_COM_DropDownClosed(sender As Object, e As EventArgs) Handles ComboBox_Com.DropDownClosed
         If (ComboBox_Com.SelectedIndex = -1) And (ComboBox_Com.Items.Count <> 0) Then
             ComboBox_Com.SelectedIndex = 0
         End If
