@@ -85,8 +85,8 @@ Partial Public Class Form1
                     Filter_Buf = DataTable3.Rows(I).Item(0)
                 End If
                 For J As Integer = 0 To Fnc_Num - 1
-                    If DataTable3.Rows(I).Item(0) = DataTable1.Rows(3 + J).Item(8).ToString Then
-                        Filter_Buf = DataTable1.Rows(3 + J).Item(9).ToString
+                    If DataTable3.Rows(I).Item(0) = DataTable1.Rows(TABLE_ROW_DATA + J).Item(TABLE_FNC_COM).ToString Then
+                        Filter_Buf = DataTable1.Rows(TABLE_ROW_DATA + J).Item(TABLE_FNC_DISP).ToString
                     End If
                 Next J
                 ' Builds a numbered list, for example "1) X" & vbCr & "2) Y".
@@ -253,16 +253,16 @@ Partial Public Class Form1
                         ' left. With start 0 it goes to the label untrimmed. Any other value
                         ' stores nothing but still returns No_Error.
                         Select Case start
-                            Case 1
-                                DataTable1.Rows(1).Item(0) = LTrim(WorkDat)
-                            Case 0
+                            Case START_FNC
+                                DataTable1.Rows(TABLE_ROW_INFO).Item(0) = LTrim(WorkDat)
+                            Case START_ID
                                 Label_TN.Text = WorkDat
                         End Select
                         GoTo FNC_END
                     End If
                 End If
             Else
-                timeout_flag = timeout_comp(5000)
+                timeout_flag = timeout_comp(SERIAL_TIMEOUT)
                 If timeout_flag > 0 Then
                     Return Error_code.Timeout
                 End If
@@ -273,7 +273,7 @@ FNC_END:
         Progress += 1
         ' Progress is one counter shared by every check. Each step adds 1, and the bar shows
         ' Progress * 100 / 150, so 75 steps show 50.
-        ProgressChanged(Progress * 100 / 150)
+        ProgressChanged(Progress * 100 / PROGRESS_MAX_START)
         sw.Stop()
 
         Return Error_code.No_Error
@@ -299,7 +299,7 @@ FNC_END:
                     End If
                 End If
             Else
-                timeout_flag = timeout_comp(5000)
+                timeout_flag = timeout_comp(SERIAL_TIMEOUT)
                 If timeout_flag > 0 Then
                     Return Error_code.Timeout
                 End If
@@ -308,7 +308,7 @@ FNC_END:
 FNC_END:
 
         Progress += 1
-        ProgressChanged(Progress * 100 / 150)
+        ProgressChanged(Progress * 100 / PROGRESS_MAX_START)
         sw.Stop()
 
         Return Error_code.No_Error
@@ -337,7 +337,7 @@ FNC_END:
                     End If
                 End If
             Else
-                timeout_flag = timeout_comp(5000)
+                timeout_flag = timeout_comp(SERIAL_TIMEOUT)
                 If timeout_flag > 0 Then
                     Return Error_code.Timeout
                 End If
@@ -346,7 +346,7 @@ FNC_END:
 FNC_END:
 
         Progress += 1
-        ProgressChanged(Progress * 100 / 150)
+        ProgressChanged(Progress * 100 / PROGRESS_MAX_START)
         sw.Stop()
 
         Return Error_code.No_Error
@@ -366,14 +366,14 @@ FNC_END:
                 ' Only the exact replies "FL,01" and "FL,00" are accepted. Any other line is
                 ' ignored until the timeout.
                 If WorkDat = "FL,01" Then
-                    DataTable1.Rows(1).Item(6) = "1"
+                    DataTable1.Rows(TABLE_ROW_INFO).Item(TABLE_FNC_SET) = "1"
                     GoTo FNC_END
                 ElseIf WorkDat = "FL,00" Then
-                    DataTable1.Rows(1).Item(6) = "0"
+                    DataTable1.Rows(TABLE_ROW_INFO).Item(TABLE_FNC_SET) = "0"
                     GoTo FNC_END
                 End If
             Else
-                timeout_flag = timeout_comp(5000)
+                timeout_flag = timeout_comp(SERIAL_TIMEOUT)
                 If timeout_flag > 0 Then
                     Return Error_code.Timeout
                 End If
@@ -383,7 +383,7 @@ FNC_END:
 
 
         Progress += 1
-        ProgressChanged(Progress * 100 / 150)
+        ProgressChanged(Progress * 100 / PROGRESS_MAX_START)
         sw.Stop()
         Return Error_code.No_Error
 
@@ -422,14 +422,14 @@ FNC_END:
                         Vr_Buff = "Ver " + WorkDat
                         ' Vr_Buff is always updated. The table is written only when status is 1.
                         If status = 1 Then
-                            DataTable1.Rows(1).Item(1) = Vr_Buff
+                            DataTable1.Rows(TABLE_ROW_INFO).Item(1) = Vr_Buff
                         End If
 
                         GoTo FNC_END
                     End If
                 End If
             Else
-                timeout_flag = timeout_comp(5000)
+                timeout_flag = timeout_comp(SERIAL_TIMEOUT)
                 If timeout_flag > 0 Then
                     Return Error_code.Timeout
                 End If
@@ -437,7 +437,7 @@ FNC_END:
         End While
 FNC_END:
         Progress += 1
-        ProgressChanged(Progress * 100 / 150)
+        ProgressChanged(Progress * 100 / PROGRESS_MAX_START)
         sw.Stop()
 
         Return Error_code.No_Error
@@ -471,18 +471,18 @@ FNC_END:
                     ' function i into the same row 3 + i from column 3, so the two lists share
                     ' rows.
                     DataTable1.Rows.Add()
-                    DataTable1.Rows(3 + i).Item(0) = WorkDat
+                    DataTable1.Rows(TABLE_ROW_DATA + i).Item(TABLE_CAT_CAT) = WorkDat
                     i += 1
 
                     Progress += 1
-                    ProgressChanged(Progress * 100 / 150)
+                    ProgressChanged(Progress * 100 / PROGRESS_MAX_START)
                     ' Restarting the stopwatch after every line makes the 5000 ms limit apply per
                     ' line, not to the whole list.
                     sw.Reset()
                     sw.Start()
                 End If
             Else
-                timeout_flag = timeout_comp(5000)
+                timeout_flag = timeout_comp(SERIAL_TIMEOUT)
                 If timeout_flag > 0 Then
                     Return Error_code.Timeout
                 End If
@@ -490,7 +490,7 @@ FNC_END:
         End While
 FNC_END:
         Progress += 1
-        ProgressChanged(Progress * 100 / 150)
+        ProgressChanged(Progress * 100 / PROGRESS_MAX_START)
         sw.Stop()
 
         Return Error_code.No_Error
@@ -519,15 +519,15 @@ FNC_END:
                     GoTo FNC_END
                 ElseIf WorkDat.Length > 3 Then
                     DataTable1.Rows.Add()
-                    DataTable1.Rows(3 + i).Item(3) = WorkDat
+                    DataTable1.Rows(TABLE_ROW_DATA + i).Item(TABLE_FNC_CAT) = WorkDat
                     i += 1
                     Progress += 1
-                    ProgressChanged(Progress * 100 / 150)
+                    ProgressChanged(Progress * 100 / PROGRESS_MAX_START)
                     sw.Reset()
                     sw.Start()
                 End If
             Else
-                timeout_flag = timeout_comp(5000)
+                timeout_flag = timeout_comp(SERIAL_FUNCTION)
                 If timeout_flag > 0 Then
                     Return Error_code.Timeout
                 End If
@@ -544,7 +544,7 @@ FNC_END:
 FNC_END:
 
         Progress += 1
-        ProgressChanged(Progress * 100 / 150)
+        ProgressChanged(Progress * 100 / PROGRESS_MAX_START)
         sw.Stop()
         Return Error_code.No_Error
 
@@ -580,7 +580,7 @@ FNC_END:
                     End If
                 End If
             Else
-                timeout_flag = timeout_comp(5000)
+                timeout_flag = timeout_comp(SERIAL_TIMEOUT)
                 If timeout_flag > 0 Then
                     Return Error_code.Timeout
                 End If
@@ -588,7 +588,7 @@ FNC_END:
         End While
 FNC_END:
         Progress += 1
-        ProgressChanged(Progress * 100 / 150)
+        ProgressChanged(Progress * 100 / PROGRESS_MAX_START)
         sw.Stop()
 
         Return Error_code.No_Error
@@ -611,21 +611,21 @@ FNC_END:
                 If WorkDat.Length > 6 Then
                     If WorkDat.Substring(0, 6) = "#PUSE," Then
                         WorkDat = WorkDat.Substring(6)
-                        ' "00" sets Wait to PUSE_OFF (0.1) and "01" sets Wait to 2.0. Other values
-                        ' are ignored until the timeout.
+                        ' "00" sets Wait to PUSE_OFF (0.1) and "01" sets Wait to PUSE_ON (2). Other
+                        ' values are ignored until the timeout.
                         If WorkDat = "00" Then
                             Wait = PUSE_OFF
                             Puse_Flag = False
                             GoTo FNC_END
                         ElseIf WorkDat = "01" Then
-                            Wait = 2.0
+                            Wait = PUSE_ON
                             Puse_Flag = True
                             GoTo FNC_END
                         End If
                     End If
                 End If
             Else
-                timeout_flag = timeout_comp(5000)
+                timeout_flag = timeout_comp(SERIAL_TIMEOUT)
                 If timeout_flag > 0 Then
                     Return Error_code.Timeout
                 End If
@@ -633,7 +633,7 @@ FNC_END:
         End While
 FNC_END:
         Progress += 1
-        ProgressChanged(Progress * 100 / 150)
+        ProgressChanged(Progress * 100 / PROGRESS_MAX_START)
         sw.Stop()
 
         Return Error_code.No_Error
@@ -746,17 +746,17 @@ FNC_END:
         Dim j As Integer
 
         For i = 0 To Cat_Num - 1
-            pattern = DataTable1.Rows(3 + i).Item(0).ToString
+            pattern = DataTable1.Rows(TABLE_ROW_DATA + i).Item(TABLE_CAT_CAT).ToString
             temp = Split(pattern, ",")
             For j = 0 To temp.Length - 1
                 ' Category fields are trimmed of spaces and written into columns 0, 1, 2 and
                 ' onward of their row.
                 temp(j) = temp(j).Trim(" "c)
-                DataTable1.Rows(3 + i).Item(0 + j) = temp(j)
+                DataTable1.Rows(TABLE_ROW_DATA + i).Item(TABLE_CAT_CAT + j) = temp(j)
             Next j
         Next i
         Progress += 1
-        ProgressChanged(Progress * 100 / 150)
+        ProgressChanged(Progress * 100 / PROGRESS_MAX_START)
     End Sub
 
     Private Sub FNC_Separate()
@@ -771,34 +771,34 @@ FNC_END:
         timeout_flag = 0
 
         For i = 0 To Fnc_Num - 1
-            pattern = DataTable1.Rows(3 + i).Item(3).ToString
+            pattern = DataTable1.Rows(TABLE_ROW_DATA + i).Item(TABLE_FNC_CAT).ToString
             temp = Split(pattern, ",")
             For j = 0 To temp.Length - 1
                 ' NUL characters are trimmed before spaces so that padded fields compare equal to
                 ' the names tested below.
                 temp(j) = temp(j).Trim(vbNullChar)
                 temp(j) = temp(j).Trim(" "c)
-                DataTable1.Rows(3 + i).Item(3 + j) = temp(j)
+                DataTable1.Rows(TABLE_ROW_DATA + i).Item(TABLE_FNC_CAT + j) = temp(j)
             Next j
 
             'Stbをdigit表記に置換する
-            If DataTable1.Rows(3 + i).Item(9).ToString = "St-b" And DataTable1.Rows(3 + i).Item(5).ToString = "9" Then
-                DataTable1.Rows(3 + i).Item(15) = "5digit"
-                DataTable1.Rows(3 + i).Item(16) = "6digit"
-                DataTable1.Rows(3 + i).Item(17) = "7digit"
-                DataTable1.Rows(3 + i).Item(18) = "8digit"
-                DataTable1.Rows(3 + i).Item(19) = "9digit"
-                DataTable1.Rows(3 + i).Item(20) = "10digit"
+            If DataTable1.Rows(TABLE_ROW_DATA + i).Item(TABLE_FNC_DISP).ToString = "St-b" And DataTable1.Rows(TABLE_ROW_DATA + i).Item(TABLE_FNC_LIMIT).ToString = "9" Then
+                DataTable1.Rows(TABLE_ROW_DATA + i).Item(15) = "5digit"
+                DataTable1.Rows(TABLE_ROW_DATA + i).Item(16) = "6digit"
+                DataTable1.Rows(TABLE_ROW_DATA + i).Item(17) = "7digit"
+                DataTable1.Rows(TABLE_ROW_DATA + i).Item(18) = "8digit"
+                DataTable1.Rows(TABLE_ROW_DATA + i).Item(19) = "9digit"
+                DataTable1.Rows(TABLE_ROW_DATA + i).Item(20) = "10digit"
             End If
 
-            If DataTable1.Rows(3 + i).Item(9).ToString = "dF" Then
-                If DataTable1.Rows(3 + i).Item(5).ToString = "0" Then
+            If DataTable1.Rows(TABLE_ROW_DATA + i).Item(TABLE_FNC_DISP).ToString = "dF" Then
+                If DataTable1.Rows(TABLE_ROW_DATA + i).Item(TABLE_FNC_LIMIT).ToString = "0" Then
                     ' A "0" in column 5 of a dF row is replaced by 10 before the current value is
                     ' read with ?#DF.
-                    DataTable1.Rows(3 + i).Item(5) = 10
+                    DataTable1.Rows(TABLE_ROW_DATA + i).Item(TABLE_FNC_LIMIT) = 10
                 End If
-                If DataTable1.Rows(3 + i).Item(19) = "3.3ec" Then
-                    DataTable1.Rows(3 + i).Item(19) = "3.3sec"
+                If DataTable1.Rows(TABLE_ROW_DATA + i).Item(19) = "3.3ec" Then
+                    DataTable1.Rows(TABLE_ROW_DATA + i).Item(19) = "3.3sec"
                 End If
 
                 StartCommand("?#DF")
@@ -812,14 +812,14 @@ FNC_END:
                         If WorkDat.Length > 4 Then
                             If WorkDat.Substring(0, 4) = "#DF," Then
                                 WorkDat = WorkDat.Substring(4)
-                                DataTable1.Rows(3 + i).Item(6) = WorkDat
+                                DataTable1.Rows(TABLE_ROW_DATA + i).Item(TABLE_FNC_SET) = WorkDat
                                 GoTo FNC_INT_END
                             End If
                         End If
                     Else
                         ' On a timeout here no error is returned. The row keeps the value split
                         ' from the function reply, and the next function is processed.
-                        timeout_flag = timeout_comp(5000)
+                        timeout_flag = timeout_comp(SERIAL_FUNCTION)
                         If timeout_flag > 0 Then
                             GoTo FNC_INT_END
                         End If
@@ -827,14 +827,14 @@ FNC_END:
                 End While
 FNC_INT_END:
                 Progress += 1
-                ProgressChanged(Progress * 100 / 150)
+                ProgressChanged(Progress * 100 / PROGRESS_MAX_START)
                 sw.Stop()
             End If
 
-            If DataTable1.Rows(3 + i).Item(9).ToString = "Cint" And DataTable1.Rows(3 + i).Item(5).ToString = "4" Then
+            If DataTable1.Rows(TABLE_ROW_DATA + i).Item(TABLE_FNC_DISP).ToString = "Cint" And DataTable1.Rows(TABLE_ROW_DATA + i).Item(TABLE_FNC_LIMIT).ToString = "4" Then
                 ' For a Cint row whose column 5 is "4", the value becomes 24 and the current value
                 ' is read with ?#CINT into column 6.
-                DataTable1.Rows(3 + i).Item(5) = 24
+                DataTable1.Rows(TABLE_ROW_DATA + i).Item(TABLE_FNC_LIMIT) = 24
                 StartCommand("?#CINT")
                 sw.Reset()
                 sw.Start()
@@ -846,12 +846,12 @@ FNC_INT_END:
                         If WorkDat.Length > 6 Then
                             If WorkDat.Substring(0, 6) = "#CINT," Then
                                 WorkDat = WorkDat.Substring(6)
-                                DataTable1.Rows(3 + i).Item(6) = WorkDat
+                                DataTable1.Rows(TABLE_ROW_DATA + i).Item(TABLE_FNC_SET) = WorkDat
                                 GoTo FNC_INT_END2
                             End If
                         End If
                     Else
-                        timeout_flag = timeout_comp(5000)
+                        timeout_flag = timeout_comp(SERIAL_FUNCTION)
                         If timeout_flag > 0 Then
                             GoTo FNC_INT_END2
                         End If
@@ -859,27 +859,27 @@ FNC_INT_END:
                 End While
 FNC_INT_END2:
                 Progress += 1
-                ProgressChanged(Progress * 100 / 150)
+                ProgressChanged(Progress * 100 / PROGRESS_MAX_START)
                 sw.Stop()
             End If
-            If DataTable1.Rows(3 + i).Item(9).ToString = "Prt" And DataTable1.Rows(3 + i).Item(17).ToString = "Int)" Then
-                DataTable1.Rows(3 + i).Item(16) = "Key(Stability)"
-                DataTable1.Rows(3 + i).Item(17) = "Interval"
+            If DataTable1.Rows(TABLE_ROW_DATA + i).Item(TABLE_FNC_DISP).ToString = "Prt" And DataTable1.Rows(TABLE_ROW_DATA + i).Item(17).ToString = "Int)" Then
+                DataTable1.Rows(TABLE_ROW_DATA + i).Item(16) = "Key(Stability)"
+                DataTable1.Rows(TABLE_ROW_DATA + i).Item(17) = "Interval"
             End If
 
-            If DataTable1.Rows(3 + i).Item(8).ToString = "#LOCK" Then
+            If DataTable1.Rows(TABLE_ROW_DATA + i).Item(TABLE_FNC_COM).ToString = "#LOCK" Then
                 ' A #LOCK entry is dropped from the function list. Its split fields are blanked
                 ' using the field count of this row.
                 For j = 0 To temp.Length - 1
-                    DataTable1.Rows(3 + i).Item(3 + j) = ""
+                    DataTable1.Rows(TABLE_ROW_DATA + i).Item(TABLE_FNC_CAT + j) = ""
                 Next j
                 ' Only column 3 is shifted up. Rows not yet processed still hold their whole
                 ' unsplit reply in column 3, so moving that one cell carries the whole entry.
                 For k = i + 1 To Fnc_Num - 1
-                    DataTable1.Rows(3 + k - 1).Item(3) = DataTable1.Rows(3 + k).Item(3)
+                    DataTable1.Rows(TABLE_ROW_DATA + k - 1).Item(TABLE_FNC_CAT) = DataTable1.Rows(TABLE_ROW_DATA + k).Item(TABLE_FNC_CAT)
                 Next k
                 ' The last entry, now moved up, is emptied so that it is not read twice.
-                DataTable1.Rows(3 + Fnc_Num - 1).Item(3) = ""
+                DataTable1.Rows(TABLE_ROW_DATA + Fnc_Num - 1).Item(TABLE_FNC_CAT) = ""
                 ' Revisit the same index, because the next function's unsplit text has just been
                 ' moved up into this row.
                 i = i - 1
@@ -887,7 +887,7 @@ FNC_INT_END2:
             End If
         Next i
         Progress += 1
-        ProgressChanged(Progress * 100 / 150)
+        ProgressChanged(Progress * 100 / PROGRESS_MAX_START)
     End Sub
 
     Private Sub CAT_Count()
@@ -898,7 +898,7 @@ FNC_INT_END2:
         While 1
             ' Counts rows from row 3 up to the first one with an empty column 0. At least one such
             ' row has to exist after the last entry, or the loop does not stop.
-            If DataTable1.Rows(3 + num).Item(0).ToString = "" Then
+            If DataTable1.Rows(TABLE_ROW_DATA + num).Item(TABLE_CAT_CAT).ToString = "" Then
                 Cat_Num = num
                 Exit While
             Else
@@ -914,7 +914,7 @@ FNC_INT_END2:
         num = 0
         While 1
             ' Same rule as CAT_Count, using column 3 for the functions.
-            If DataTable1.Rows(3 + num).Item(3).ToString = "" Then
+            If DataTable1.Rows(TABLE_ROW_DATA + num).Item(TABLE_FNC_CAT).ToString = "" Then
                 Fnc_Num = num
                 Exit While
             Else
@@ -929,14 +929,14 @@ FNC_INT_END2:
 
         For num = 0 To Cat_Num - 1
             ' The tab text is taken from column 1, the second field of each category reply.
-            TabControl1.TabPages.Add(DataTable1.Rows(3 + num).Item(1))
+            TabControl1.TabPages.Add(DataTable1.Rows(TABLE_ROW_DATA + num).Item(TABLE_CAT_DISP))
             ' TabPages(num) is the page just added only when the control held no tabs before this
             ' loop.
             TabControl1.TabPages(num).AutoScroll = True
             TabControl1.TabPages(num).BackColor = Color.White
         Next num
         Progress += 1
-        ProgressChanged(Progress * 100 / 150)
+        ProgressChanged(Progress * 100 / PROGRESS_MAX_START)
     End Sub
 
 
@@ -990,7 +990,7 @@ FNC_INT_END2:
             Flt_Show()
         End If
         Progress += 1
-        ProgressChanged(Progress * 100 / 150)
+        ProgressChanged(Progress * 100 / PROGRESS_MAX_START)
     End Sub
 
     Private Sub Fnc_Undo()

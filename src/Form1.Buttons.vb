@@ -61,7 +61,7 @@ Partial Public Class Form1
     Private Sub Button_Start1_Click(sender As Object, e As EventArgs) Handles Button_Start1.Click
         Dim errId As Integer
 
-        StartRoutine_Start(1)
+        StartRoutine_Start(START_TABLE_HOLD)
         ' With no port chosen, only the message is shown, and the routine still runs the normal
         ' end steps below.
         If ComboBox_Com.Text = "" Then
@@ -92,7 +92,7 @@ Partial Public Class Form1
 
                 ' 60/80判定  
                 ' バージョン
-                errId = TN_Check(0)
+                errId = TN_Check(START_ID)
                 If (errId <> 0) Then
                     Error_Disp(errId)
                     RsClose()
@@ -137,7 +137,7 @@ Partial Public Class Form1
         Dim Ret As Integer = 0
         Dim errId As Integer
 
-        StartRoutine_Start(0)
+        StartRoutine_Start(START_TABLE_RESET)
         If ComboBox_Com.Text = "" Then
             ErrorMessage_Com()
         Else
@@ -185,7 +185,7 @@ Partial Public Class Form1
                         Delay(PUSE_OFF)
 
                         ' 60/80判定 -------------  
-                        errId = TN_Check(1)
+                        errId = TN_Check(START_FNC)
                         If (errId <> 0) Then
                             Error_Disp(errId)
                             RsClose()
@@ -228,7 +228,7 @@ Partial Public Class Form1
                         FNC_Separate()      ' 項目を分ける
 
                         CAT_Show()            ' タブ表示
-                        FNC_Show(1)           ' タブ表示
+                        FNC_Show(START_READ_FNC) ' タブ表示
 
                         CAT_Remove()          ' 既存テーブルクリア
 
@@ -255,7 +255,7 @@ Partial Public Class Form1
     Private Sub Button_AutoSetting_Click(sender As Object, e As EventArgs) Handles Button_AutoSetting.Click
         Dim errId As Integer
 
-        StartRoutine_Start(1)
+        StartRoutine_Start(START_TABLE_HOLD)
 
         Com_Start_Flag = True
 

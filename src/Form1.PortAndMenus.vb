@@ -57,7 +57,7 @@ Partial Public Class Form1
             write_result = Fnc_init_write()
             ProgressChanged(100)
             '-------------------------------------------
-            StartRoutine_Start(0)
+            StartRoutine_Start(START_TABLE_RESET)
             '-------------------------------------------
 
             Puse_check()
@@ -69,7 +69,7 @@ Partial Public Class Form1
                 ' The four checks run in this order. Any failure closes the port, shows the error
                 ' and restores the controls through StartRoutine_Error, and the tables are not
                 ' rebuilt.
-                result = TN_Check(1)
+                result = TN_Check(START_FNC)
                 If result Then
                     Error_Disp(result)
                     RsClose()
@@ -105,7 +105,7 @@ Partial Public Class Form1
                 CAT_Separate()
                 FNC_Separate()
                 CAT_Show()
-                FNC_Show(1)
+                FNC_Show(START_READ_FNC)
                 CAT_Remove()
 
                 ' The write's own result is reported once the table has been read again.
@@ -146,11 +146,11 @@ Partial Public Class Form1
         If OpenFileDialog1.ShowDialog() = DialogResult.OK Then
             '----------------------------------------------------
 
-            StartRoutine_Start(0)
+            StartRoutine_Start(START_TABLE_RESET)
 
-            ' StartRoutine_Start(0) has just written the four header rows. They are cleared here
-            ' because the file must supply its own, and at least 4 rows must come back or the load
-            ' fails.
+            ' StartRoutine_Start(START_TABLE_RESET) has just written the four header rows. They are
+            ' cleared here because the file must supply its own, and at least 4 rows must come back
+            ' or the load fails.
             DataTable1.Rows.Clear()
 
             '------------------------------------------------------
@@ -191,14 +191,14 @@ Partial Public Class Form1
                     Progress = Progress + 1
                     ' This scale assumes about 150 lines. For example, 75 lines gives 50; past
                     ' that the bar stays full.
-                    ProgressChanged(Progress * 100 / 150)
+                    ProgressChanged(Progress * 100 / PROGRESS_MAX_START)
                 End While
 CSV_End:
                 If DataTable1.Rows.Count < 4 Then error_flag = True
             End Using
             '----------------------------------------
             If error_flag Then
-                Error_Disp(8)
+                Error_Disp(Error_code.CsvData)
                 error_flag = False
                 ' On error the four default header rows are restored. StartRoutine_End still runs
                 ' through Error_Exit, and it also runs when the dialog is cancelled.
@@ -220,7 +220,7 @@ CSV_End:
             CAT_Count()
             FNC_Count()
             CAT_Show()
-            FNC_Show(FALSE)
+            FNC_Show(FILE_OPEN_FNC)
             Flt_Show()
             CAT_Remove()
             ProgressChanged(100)
@@ -401,21 +401,21 @@ Error_Exit:
         For i = 0 To 3
             DataTable1.Rows.Add()
         Next
-        DataTable1.Rows(0).Item(0) = "WinCT-ParamSet"
-        DataTable1.Rows(1).Item(6) = "You can only change this column"
+        DataTable1.Rows(TABLE_ROW_NOTE).Item(0) = "WinCT-ParamSet"
+        DataTable1.Rows(TABLE_ROW_INFO).Item(TABLE_FNC_SET) = "You can only change this column"
 
-        DataTable1.Rows(2).Item(0) = "Class number"
-        DataTable1.Rows(2).Item(1) = "Display"
-        DataTable1.Rows(2).Item(2) = "Description"
-        DataTable1.Rows(2).Item(3) = "Class number"
-        DataTable1.Rows(2).Item(4) = "Item number"
-        DataTable1.Rows(2).Item(5) = "Upper limit"
-        DataTable1.Rows(2).Item(6) = "Setting value"
-        DataTable1.Rows(2).Item(7) = "Initial value"
-        DataTable1.Rows(2).Item(8) = "Command name"
-        DataTable1.Rows(2).Item(9) = "Display"
-        DataTable1.Rows(2).Item(10) = "Description"
-        DataTable1.Rows(2).Item(TABLE_FNC_VALCAP) = "Description of setting value"
+        DataTable1.Rows(TABLE_ROW_CAP).Item(TABLE_CAT_CAT) = "Class number"
+        DataTable1.Rows(TABLE_ROW_CAP).Item(TABLE_CAT_DISP) = "Display"
+        DataTable1.Rows(TABLE_ROW_CAP).Item(TABLE_CAT_CAP) = "Description"
+        DataTable1.Rows(TABLE_ROW_CAP).Item(TABLE_FNC_CAT) = "Class number"
+        DataTable1.Rows(TABLE_ROW_CAP).Item(TABLE_FNC_NO) = "Item number"
+        DataTable1.Rows(TABLE_ROW_CAP).Item(TABLE_FNC_LIMIT) = "Upper limit"
+        DataTable1.Rows(TABLE_ROW_CAP).Item(TABLE_FNC_SET) = "Setting value"
+        DataTable1.Rows(TABLE_ROW_CAP).Item(TABLE_FNC_INIT) = "Initial value"
+        DataTable1.Rows(TABLE_ROW_CAP).Item(TABLE_FNC_COM) = "Command name"
+        DataTable1.Rows(TABLE_ROW_CAP).Item(TABLE_FNC_DISP) = "Display"
+        DataTable1.Rows(TABLE_ROW_CAP).Item(TABLE_FNC_CAP) = "Description"
+        DataTable1.Rows(TABLE_ROW_CAP).Item(TABLE_FNC_VALCAP) = "Description of setting value"
     End Sub
 
     ''' <summary>
@@ -430,11 +430,11 @@ Error_Exit:
                 SerialPort1.Open()
                 SerialPort1.DiscardInBuffer()
             Catch
-                Return 1
+                Return ERROR_COMOPEN
             End Try
         End If
 
-        Return 0
+        Return OK
     End Function
 
     Private Sub RsClose()
@@ -546,7 +546,7 @@ Error_Exit:
     Private Sub OptionReset()
         Bps_buff = 2400
         Length_buff = 7
-        Parity_buff = 2
+        Parity_buff = IO.Ports.Parity.Even
         OptionSet()
         SerialPort1.WriteTimeout = 2000
         SerialPort1.ReadTimeout = 2000
@@ -563,7 +563,7 @@ Error_Exit:
         ' The two arrays are read in pairs: (7, even), (7, odd), (8, none). The parity codes 2/1/0
         ' follow System.IO.Ports.Parity, where Even=2, Odd=1 and None=0.
         Dim LengthArray() As Integer = {7, 7, 8}
-        Dim ParityArray() As Integer = {2, 1, 0}
+        Dim ParityArray() As Integer = {IO.Ports.Parity.Even, IO.Ports.Parity.Odd, IO.Ports.Parity.None}
 
         For A As Integer = 0 To BpsArray.Length - 1
             Bps_buff = BpsArray(A)
@@ -572,9 +572,8 @@ Error_Exit:
                 Length_buff = LengthArray(B)
                 Parity_buff = ParityArray(B)
                 ' Progress rises once per framing and once per attempt, up to 21 + 42 = 63 steps.
-                ' The * 100 / 100 leaves the value unchanged.
                 Progress = Progress + 1
-                ProgressChanged(Progress * 100 / 100)
+                ProgressChanged(Progress * 100 / PROGRESS_MAX_AUTO)
 
                 For cnt As Integer = 0 To 1
                     ' RsOpen applies Bps_buff and the rest only when the port is closed. Every
@@ -609,11 +608,11 @@ Error_Exit:
                                     sw.Stop()
                                     Auto_Apply()
                                     ProgressChanged(100)
-                                    Return False
+                                    Return Error_code.No_Error
                                 End If
                             End If
                         Else
-                            result = timeout_comp(100)
+                            result = timeout_comp(SERIAL_SWITCH)
                             If result > 0 Then
                                 RsClose()
                                 sw.Stop()
@@ -627,20 +626,20 @@ Error_Exit:
                         If Form_Close_Flag Then
                             RsClose()
                             sw.Stop()
-                            Return 2
+                            Return Error_code.Connect
                         End If
                     Loop
 
                     Progress = Progress + 1
-                    ProgressChanged(Progress * 100 / 100)
+                    ProgressChanged(Progress * 100 / PROGRESS_MAX_AUTO)
                 Next
             Next
         Next
         Bps_buff = 2400
         Length_buff = 7
-        Parity_buff = 2
+        Parity_buff = IO.Ports.Parity.Even
         Auto_Apply()
-        Return 2
+        Return Error_code.Connect
     End Function
 
     Private Sub ComPortCheck()
@@ -910,19 +909,19 @@ Error_Exit:
     Private Sub PARITY_EVEN_Click(sender As Object, e As EventArgs) Handles PARITY_EVEN.Click
         Parity_Check_Reset()
         PARITY_EVEN.Checked = True
-        Parity_buff = 2
+        Parity_buff = IO.Ports.Parity.Even
     End Sub
 
     Private Sub PARITY_ODD_Click(sender As Object, e As EventArgs) Handles PARITY_ODD.Click
         Parity_Check_Reset()
         PARITY_ODD.Checked = True
-        Parity_buff = 1
+        Parity_buff = IO.Ports.Parity.Odd
     End Sub
 
     Private Sub PARITY_NONE_Click(sender As Object, e As EventArgs) Handles PARITY_NONE.Click
         Parity_Check_Reset()
         PARITY_NONE.Checked = True
-        Parity_buff = 0
+        Parity_buff = IO.Ports.Parity.None
     End Sub
 
     Private Sub Auto_Apply()
@@ -973,13 +972,13 @@ Error_Exit:
 
     Private Sub Auto_Parity_Apply()
         Select Case Parity_buff
-            Case 2
+            Case IO.Ports.Parity.Even
                 Parity_Check_Reset()
                 PARITY_EVEN.Checked = True
-            Case 1
+            Case IO.Ports.Parity.Odd
                 Parity_Check_Reset()
                 PARITY_ODD.Checked = True
-            Case 0
+            Case IO.Ports.Parity.None
                 Parity_Check_Reset()
                 PARITY_NONE.Checked = True
         End Select

@@ -232,7 +232,7 @@ Partial Public Class Form1
     ''' Wait starts at the same 0.1 as PUSE_OFF; PUSE_ON is an Integer, so storing it here widens it
     ''' to 2.0.
     ''' </summary>
-    Private Wait As Double = 0.1
+    Private Wait As Double = PUSE_OFF
     Private Puse_Flag As Boolean
     Private Const PUSE_ON As Integer = 2
     Private Const PUSE_OFF As Double = 0.1
