@@ -5,102 +5,96 @@ Partial Public Class Form1
     Private Sub ErrorMessage_Com()
 
         Dim CurrentCultureName As String
-        Dim Buf As DialogResult
 
-        CurrentCultureName = System.Globalization.CultureInfo.CurrentCulture.Name.ToString
+        CurrentCultureName = System.Globalization.CultureInfo.CurrentCulture.Name
 
         ' Only the exact culture name "ja-JP" gets Japanese text. Every other culture gets
         ' English.
         If CurrentCultureName = "ja-JP" Then
-            Buf = MsgBox("ポートが開けません。" + vbCr + "COMポートの設定を確認してください。", MsgBoxStyle.Critical)
+            MsgBox("ポートが開けません。" + vbCr + "COMポートの設定を確認してください。", MsgBoxStyle.Critical)
         Else
-            Buf = MsgBox("Can not Open!" + vbCr + "Please Check Setting of Com Port.", MsgBoxStyle.Critical)
+            MsgBox("Can not Open!" + vbCr + "Please Check Setting of Com Port.", MsgBoxStyle.Critical)
         End If
     End Sub
 
     Private Sub ErrorMessage_Connect()
         Dim CurrentCultureName As String
-        Dim Buf As DialogResult
 
-        CurrentCultureName = System.Globalization.CultureInfo.CurrentCulture.Name.ToString
+        CurrentCultureName = System.Globalization.CultureInfo.CurrentCulture.Name
 
         If CurrentCultureName = "ja-JP" Then
-            Buf = MsgBox("通信エラー", MsgBoxStyle.Critical)
+            MsgBox("通信エラー", MsgBoxStyle.Critical)
         Else
-            Buf = MsgBox("Communication Error!  ", MsgBoxStyle.Critical)
+            MsgBox("Communication Error!  ", MsgBoxStyle.Critical)
         End If
 
     End Sub
 
     Private Sub ErrorMessage_Rx()
         Dim CurrentCultureName As String
-        Dim Buf As DialogResult
 
-        CurrentCultureName = System.Globalization.CultureInfo.CurrentCulture.Name.ToString
+        CurrentCultureName = System.Globalization.CultureInfo.CurrentCulture.Name
 
         If CurrentCultureName = "ja-JP" Then
-            Buf = MsgBox("データ受信エラー", MsgBoxStyle.Critical)
+            MsgBox("データ受信エラー", MsgBoxStyle.Critical)
         Else
-            Buf = MsgBox("Recieve Data Error!  ", MsgBoxStyle.Critical)
+            MsgBox("Recieve Data Error!  ", MsgBoxStyle.Critical)
         End If
 
     End Sub
 
     Private Sub ErrorMessage_Timeout()
         Dim CurrentCultureName As String
-        Dim Buf As DialogResult
 
-        CurrentCultureName = System.Globalization.CultureInfo.CurrentCulture.Name.ToString
+        CurrentCultureName = System.Globalization.CultureInfo.CurrentCulture.Name
 
         If CurrentCultureName = "ja-JP" Then
-            Buf = MsgBox("シリアルポートの読み取りがタイムアウトしました。", MsgBoxStyle.Critical)
+            MsgBox("シリアルポートの読み取りがタイムアウトしました。", MsgBoxStyle.Critical)
         Else
-            Buf = MsgBox("Serial Port Read Timed Out!  ", MsgBoxStyle.Critical)
+            MsgBox("Serial Port Read Timed Out!  ", MsgBoxStyle.Critical)
         End If
     End Sub
     Private Sub ErrorMessage_Flt()
         Dim CurrentCultureName As String
-        Dim Buf As DialogResult
 
-        CurrentCultureName = System.Globalization.CultureInfo.CurrentCulture.Name.ToString
+        CurrentCultureName = System.Globalization.CultureInfo.CurrentCulture.Name
 
         If CurrentCultureName = "ja-JP" Then
-            Buf = MsgBox("この天びんでは、「ユーザー設定」を選択できません。", MsgBoxStyle.Critical)
+            MsgBox("この天びんでは、「ユーザー設定」を選択できません。", MsgBoxStyle.Critical)
         Else
-            Buf = MsgBox("For this balance, 'User Setting' cannot be selected.", MsgBoxStyle.Critical)
+            MsgBox("For this balance, 'User Setting' cannot be selected.", MsgBoxStyle.Critical)
         End If
 
     End Sub
 
     Private Sub ErrorMessage_SetPrameter()
         Dim CurrentCultureName As String
-        Dim Buf As DialogResult
-        Dim Filter_Buf As String = ""
+        Dim Param_Name As String = ""
         Try
 
             For I As Integer = 0 To DataTable3.Rows.Count - 1
                 ' The "Filter Setting" row is listed under that name. Other rows are matched to
                 ' column 8 of the function rows and listed by their column 9 name.
                 If DataTable3.Rows(I).Item(0) = "Filter Setting" Then
-                    Filter_Buf = DataTable3.Rows(I).Item(0)
+                    Param_Name = DataTable3.Rows(I).Item(0)
                 End If
                 For J As Integer = 0 To Fnc_Num - 1
                     If DataTable3.Rows(I).Item(0) = DataTable1.Rows(TABLE_ROW_DATA + J).Item(TABLE_FNC_COM).ToString Then
-                        Filter_Buf = DataTable1.Rows(TABLE_ROW_DATA + J).Item(TABLE_FNC_DISP).ToString
+                        Param_Name = DataTable1.Rows(TABLE_ROW_DATA + J).Item(TABLE_FNC_DISP).ToString
                     End If
                 Next J
                 ' Builds a numbered list, for example "1) X" & vbCr & "2) Y".
-                SetErrDat = SetErrDat & I + 1 & ") " & Filter_Buf & vbCr
+                SetErrDat = SetErrDat & I + 1 & ") " & Param_Name & vbCr
             Next I
         Catch
 
         End Try
 
-        CurrentCultureName = System.Globalization.CultureInfo.CurrentCulture.Name.ToString
+        CurrentCultureName = System.Globalization.CultureInfo.CurrentCulture.Name
         If CurrentCultureName = "ja-JP" Then
-            Buf = MsgBox("次のパラメーターを設定できませんでした。" & vbCr & SetErrDat, MsgBoxStyle.Critical)
+            MsgBox("次のパラメーターを設定できませんでした。" & vbCr & SetErrDat, MsgBoxStyle.Critical)
         Else
-            Buf = MsgBox("The following parameters could not be set." & vbCr & SetErrDat, MsgBoxStyle.Critical)
+            MsgBox("The following parameters could not be set." & vbCr & SetErrDat, MsgBoxStyle.Critical)
         End If
         ' Cleared after display so that the next report starts from an empty list.
         SetErrDat = ""
@@ -110,54 +104,50 @@ Partial Public Class Form1
 
     Private Sub ErrorMessage_PasswordLock()
         Dim CurrentCultureName As String
-        Dim Buf As DialogResult
 
-        CurrentCultureName = System.Globalization.CultureInfo.CurrentCulture.Name.ToString
+        CurrentCultureName = System.Globalization.CultureInfo.CurrentCulture.Name
 
         If CurrentCultureName = "ja-JP" Then
-            Buf = MsgBox("天びんのパスワードロック機能を無効にしてください。", MsgBoxStyle.Critical)
+            MsgBox("天びんのパスワードロック機能を無効にしてください。", MsgBoxStyle.Critical)
         Else
-            Buf = MsgBox("Please disable the password lock function of the balance.", MsgBoxStyle.Critical)
+            MsgBox("Please disable the password lock function of the balance.", MsgBoxStyle.Critical)
         End If
     End Sub
 
     Private Sub ErrorMessage_CsvData()
         Dim CurrentCultureName As String
-        Dim Buf As DialogResult
 
-        CurrentCultureName = System.Globalization.CultureInfo.CurrentCulture.Name.ToString
+        CurrentCultureName = System.Globalization.CultureInfo.CurrentCulture.Name
 
         If CurrentCultureName = "ja-JP" Then
-            Buf = MsgBox("ファイルを開けません。", MsgBoxStyle.Critical)
+            MsgBox("ファイルを開けません。", MsgBoxStyle.Critical)
         Else
-            Buf = MsgBox("File can not open.", MsgBoxStyle.Critical)
+            MsgBox("File can not open.", MsgBoxStyle.Critical)
         End If
     End Sub
 
     Private Sub ErrorMessage_CsvVr()
         Dim CurrentCultureName As String
-        Dim Buf As DialogResult
 
-        CurrentCultureName = System.Globalization.CultureInfo.CurrentCulture.Name.ToString
+        CurrentCultureName = System.Globalization.CultureInfo.CurrentCulture.Name
 
         If CurrentCultureName = "ja-JP" Then
-            Buf = MsgBox("天びんのソフトウェアバージョンが異なるため、変更できません。", MsgBoxStyle.Critical)
+            MsgBox("天びんのソフトウェアバージョンが異なるため、変更できません。", MsgBoxStyle.Critical)
         Else
-            Buf = MsgBox("It cannot be changed because the software version of the balance is different.", MsgBoxStyle.Critical)
+            MsgBox("It cannot be changed because the software version of the balance is different.", MsgBoxStyle.Critical)
         End If
 
     End Sub
 
     Private Sub ErrorMessage_NonFlt()
         Dim CurrentCultureName As String
-        Dim Buf As DialogResult
 
-        CurrentCultureName = System.Globalization.CultureInfo.CurrentCulture.Name.ToString
+        CurrentCultureName = System.Globalization.CultureInfo.CurrentCulture.Name
 
         If CurrentCultureName = "ja-JP" Then
-            Buf = MsgBox("天びんのソフトウェアバージョンが異なるため、変更できません。", MsgBoxStyle.Critical)
+            MsgBox("天びんのソフトウェアバージョンが異なるため、変更できません。", MsgBoxStyle.Critical)
         Else
-            Buf = MsgBox("It cannot be changed because the software version of the balance is different.", MsgBoxStyle.Critical)
+            MsgBox("It cannot be changed because the software version of the balance is different.", MsgBoxStyle.Critical)
         End If
 
     End Sub
@@ -199,7 +189,7 @@ Partial Public Class Form1
 
         ' The end time is counted in seconds: the OLE date of today times 86400, plus Timer
         ' (seconds since midnight), plus D.
-        Time_buf = CDbl(86400 * Today.ToOADate + DateAndTime.Timer + D)
+        Time_buf = 86400 * Today.ToOADate + DateAndTime.Timer + D
 
         While Time_buf > 86400 * Today.ToOADate + DateAndTime.Timer
             ' Busy-waits with DoEvents so the form and the serial receive handling keep running

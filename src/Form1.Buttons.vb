@@ -134,7 +134,6 @@ Partial Public Class Form1
 
     '------粗調整------
     Private Sub Button_Start_Click(sender As Object, e As EventArgs) Handles Button_Start.Click
-        Dim Ret As Integer = 0
         Dim errId As Integer
 
         StartRoutine_Start(START_TABLE_RESET)
@@ -277,7 +276,7 @@ Partial Public Class Form1
     ''' </summary>
     Private Sub Button_Change2_Click(sender As Object, e As EventArgs) Handles Button_Change2.Click
         Dim Ret As Integer
-        Dim loc As String = System.Globalization.CultureInfo.CurrentCulture.Name.ToString
+        Dim loc As String = System.Globalization.CultureInfo.CurrentCulture.Name
         Dim dlgRet As DialogResult
 
 
@@ -351,7 +350,7 @@ Partial Public Class Form1
     ''' </summary>
     Private Sub Button_Change_Click(sender As Object, e As EventArgs) Handles Button_Change.Click
         Dim Ret As Integer
-        Dim loc As String = System.Globalization.CultureInfo.CurrentCulture.Name.ToString
+        Dim loc As String = System.Globalization.CultureInfo.CurrentCulture.Name
         Dim dlgRet As DialogResult
 
         If loc = "ja-JP" Then
@@ -418,7 +417,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub Button_Undo2_Click(sender As Object, e As EventArgs) Handles Button_Undo2.Click
-        Dim loc As String = System.Globalization.CultureInfo.CurrentCulture.Name.ToString
+        Dim loc As String = System.Globalization.CultureInfo.CurrentCulture.Name
         Dim dlgRet As DialogResult
 
         If loc = "ja-JP" Then
@@ -447,7 +446,7 @@ Partial Public Class Form1
 
 
     Private Sub Button_Undo_Click(sender As Object, e As EventArgs) Handles Button_Undo.Click
-        Dim loc As String = System.Globalization.CultureInfo.CurrentCulture.Name.ToString
+        Dim loc As String = System.Globalization.CultureInfo.CurrentCulture.Name
         Dim dlgRet As DialogResult
 
         If loc = "ja-JP" Then

@@ -9,7 +9,7 @@ Partial Public Class Form1
     Private Sub Button_Init_Click(sender As Object, e As EventArgs) Handles Button_Init.Click
         Dim result As Integer
         Dim write_result As Integer
-        Dim sys_name As String = System.Globalization.CultureInfo.CurrentCulture.Name.ToString
+        Dim sys_name As String = System.Globalization.CultureInfo.CurrentCulture.Name
         Dim res As DialogResult
 
         ' Only the exact culture name "ja-JP" gets Japanese text. Every other culture gets
@@ -141,7 +141,6 @@ Partial Public Class Form1
     Private Sub OpenToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles OpenToolStripMenuItem.Click
         Dim str As String
         Dim error_flag As Boolean = False
-        Dim seikei_error As Boolean = False
 
         If OpenFileDialog1.ShowDialog() = DialogResult.OK Then
             '----------------------------------------------------
@@ -526,12 +525,12 @@ Error_Exit:
 
     Private Sub OptionSet()
         Try
-            Dim recv As String = ComboBox_Com.SelectedItem.ToString
-            Dim tgt As Integer = recv.IndexOf(" ")
+            Dim item As String = ComboBox_Com.SelectedItem.ToString
+            Dim tgt As Integer = item.IndexOf(" ")
             ' Combo items have the form "COMn  name", so the port name is the text before the
             ' first space. Any failure, including no selection, is swallowed and leaves the
             ' previous port settings in place.
-            SerialPort1.PortName = recv.Substring(0, tgt)
+            SerialPort1.PortName = item.Substring(0, tgt)
             SerialPort1.BaudRate = Bps_buff
             SerialPort1.DataBits = Length_buff
             SerialPort1.Parity = Parity_buff
@@ -645,13 +644,10 @@ Error_Exit:
     Private Sub ComPortCheck()
         Dim computer = "."
         Dim objWMIService = GetObject("winmgmts:\\" + computer + "\root\cimv2")
-        Dim com_names = System.IO.Ports.SerialPort.GetPortNames
         Dim objItems As Object
         Dim Read() As String
-        Dim max As Short
         Dim read1() As String
 
-        max = 7
         ' Only devices whose Name contains "(COM" are listed, because the Split calls below need
         ' that text.
         objItems = objWMIService.ExecQuery("Select * from Win32_PNPEntity Where (ClassGuid = '{4D36E978-E325-11CE-BFC1-08002BE10318}') and (Name like '%(COM%)')")
@@ -665,9 +661,6 @@ Error_Exit:
                 ' read1(0) = "3", so the item is "COM3  USB Serial Port ". DeviceID is filled in
                 ' the same order as the combo items.
                 Read = Split(objitem.Name, "(COM")
-                If Len(Read(0)) > max Then
-                    max = Len(Read(0))
-                End If
                 read1 = Split(Read(1), ")")
                 DeviceID.Add("COM" & read1(0))
                 ComboBox_Com.Items.Add("COM" & read1(0) & "  " & Read(0))
@@ -1030,13 +1023,12 @@ Error_Exit:
     End Sub
 
     Private Sub CompletedMessage()
-        Dim sys_name As String = System.Globalization.CultureInfo.CurrentCulture.Name.ToString
-        Dim res As DialogResult
+        Dim sys_name As String = System.Globalization.CultureInfo.CurrentCulture.Name
 
         If sys_name = "ja-JP" Then
-            res = MsgBox("正常に完了しました。")
+            MsgBox("正常に完了しました。")
         Else
-            res = MsgBox("Successfully completed.")
+            MsgBox("Successfully completed.")
         End If
     End Sub
 End Class
