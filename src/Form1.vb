@@ -117,9 +117,6 @@ Partial Public Class Form1
     Private RecvDat As String = ""
     Private WorkDat As String = ""
     Private SetErrDat As String = ""
-    ''' <summary>
-    ''' Boolean fields start False, so every flag reads as cleared when the form opens.
-    ''' </summary>
     Private Recv_Flag As Boolean
     Private RecvChangeFlag As Boolean
     Private Com_Start_Flag As Boolean
@@ -129,33 +126,16 @@ Partial Public Class Form1
     Private Save_Flag As Boolean
     Private Form_Close_Flag As Boolean
     Private Set_Error_Flag As Boolean
-    ''' <summary>
-    ''' UInt16 holds at most 65535, so the highest menu rate of 38400 fits, and 57600 would too, but
-    ''' 115200 would overflow.
-    ''' </summary>
     Private Bps_buff As UInt16
     Private Length_buff As UInt16
     Private Parity_buff As Integer
     Private Cat_Num As Integer
     Private Fnc_Num As Integer
-    ''' <summary>
-    ''' Unlike RecvDat, WorkDat and SetErrDat, ID_Buf and Vr_Buff start as Nothing.
-    ''' </summary>
     Private ID_Buf As String
     Private Vr_Buff As String
     Private Progress As Integer
-    ''' <summary>
-    ''' Dim at class level is Private, so this list is reachable only from this form.
-    ''' </summary>
     Dim DeviceID As New List(Of String)
-    ''' <summary>
-    ''' A Visual Basic array bound is the last index, so this holds 101 slots, 0 to 100, each
-    ''' Nothing until filled.
-    ''' </summary>
     Private FncCombo(100) As ComboBox
-    ''' <summary>
-    ''' The stopwatch is created stopped and measures nothing until Start is called.
-    ''' </summary>
     Private sw As New Stopwatch()
     Private cycl_cnt As Integer
 #End Region
@@ -228,20 +208,12 @@ Partial Public Class Form1
 #End Region
 
 #Region " 変数定義 "
-    ''' <summary>
-    ''' Wait starts at the same 0.1 as PUSE_OFF; PUSE_ON is an Integer, so storing it here widens it
-    ''' to 2.0.
-    ''' </summary>
     Private Wait As Double = PUSE_OFF
     Private Puse_Flag As Boolean
     Private Const PUSE_ON As Integer = 2
     Private Const PUSE_OFF As Double = 0.1
 #End Region
 
-    ''' <summary>
-    ''' Every WithEvents control stays Nothing until InitializeComponent runs, so nothing may use
-    ''' them before this call.
-    ''' </summary>
     Public Sub New()
         InitializeComponent()
     End Sub
@@ -249,11 +221,7 @@ Partial Public Class Form1
     'フォームがコンポーネントの一覧をクリーンアップするために dispose をオーバーライドします。
     <System.Diagnostics.DebuggerNonUserCode()> _
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
-        ' Finally makes the base Dispose run even if disposing the components throws, so the form
-        ' itself is still released.
         Try
-            ' When disposing is False the call comes from finalization, and other managed objects
-            ' must not be touched then.
             If disposing AndAlso components IsNot Nothing Then
                 components.Dispose()
             End If
