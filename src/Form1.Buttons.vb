@@ -80,7 +80,7 @@ Partial Public Class Form1
 
                 ' Monitor接続時の処理
                 '-----------------------
-                SaveMySettings()      ' conf.ini を保存
+                SaveMySettings()      ' My.Settings を保存
                 DispReset()           '表示をリセット
                 Send_OFF()           ' 60/80 signal     
 
@@ -151,7 +151,7 @@ Partial Public Class Form1
             End If
 
             If SerialPort1.IsOpen = True Then
-                SaveMySettings()      ' conf.ini を保存
+                SaveMySettings()      ' My.Settings を保存
 
                 ProgressChanged(Progress + 1)
                 Tab_Clear()           ' LockOFF座標を初期化
