@@ -341,7 +341,7 @@ Error_Exit:
     ''' data and only locks the controls.
     ''' </summary>
     Private Sub StartRoutine_Start(table_change As Integer)
-        If table_change = 0 Then
+        If table_change = START_TABLE_RESET Then
             DataTable1.Clear()
             TabControl1.TabPages.Clear()
             Label7.Text = ""
